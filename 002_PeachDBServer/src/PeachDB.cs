@@ -1,0 +1,521 @@
+using DAO;
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+using System;
+using System.Reflection;
+using System.Runtime.CompilerServices;
+
+namespace PeachDBServer
+{
+
+	public partial class PeachDB
+	{
+
+/// <summary>
+/// Processes one built kit taken from the current row of ps. Each component in the Kit table is
+/// deducted by KitQty times the kit's Supp, and the kit itself is added by Supp. Returns "Success",
+/// or "!" followed by the exception message when any step throws.
+/// </summary>
+private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
+		{
+			Recordset csgnrst;
+			string uCost = "";
+
+			bool custCsgn;
+			// Only the current record of Info is read. CsgnYN, CsgnWH and Pbsdate are taken from
+			// whichever row the recordset opens on.
+			DAO.Recordset Info = pbsdb.OpenRecordset("Info", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			Recordset kitsrst;
+			double whqty;
+			string cmonth;
+			// VELVATIXInfo is read only for SupressKitTrn, again from its current record.
+			DAO.Recordset VELVATIXInfo = pbsdb.OpenRecordset("VELVATIXInfo", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			Recordset prodgrph;
+			Recordset prodrst = pbsdb.OpenRecordset("Product", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			Recordset prodcsgnrst = pbsdb.OpenRecordset("ProdCsgn", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			Recordset stkTrnRst = pbsdb.OpenRecordset("Stktrans", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			// Product is searched by Seek on the Part index. Seek needs a table-type recordset
+			// with an index set first.
+			prodrst.Index = "Part";
+			prodgrph = pbsdb.OpenRecordset("ProdGrph", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			prodgrph.Index = "Part";
+			csgnrst = pbsdb.OpenRecordset("CsgnGrph", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			csgnrst.Index = "Part";
+			float costtot;
+			float supp;
+			float lastCost;
+			string sql;
+			float usageQty;
+			string cpart;
+			float csupp;
+			string ckitpart;
+			float ckitqty;
+			string status;
+			int month3;
+			int year;
+			double WHQty3 = default(double);
+			try
+			{
+				// ProdCsgn is keyed by part plus area. The area is either the store code or the
+				// consignment warehouse code held in uCost.
+				prodcsgnrst.Index = "Part";
+				// When consignment is on, uCost holds the trimmed CsgnWH code. It is later used as
+				// the area key to find the warehouse row, whose quantity is recorded as whqty.
+				if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["CsgnYN"]).Value), true, false))
+				{
+					custCsgn = true;
+					uCost = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["CsgnWH"]).Value), "")));
+				}
+				else
+				{
+					custCsgn = false;
+					uCost = "";
+				}
+
+				// The date is fixed to dd/MM/yyyy so that Mid(4,2) yields the month and Mid(7,4)
+				// yields the year for the history tables. Changing this format breaks both
+				// extractions.
+				cmonth = Strings.Format(RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["Pbsdate"]).Value), "dd/MM/yyyy");
+
+				ckitpart = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Part"]).Value), "")));
+				// csupp is the number of kits built. ckitqty is always 1, so each component moves
+				// by KitQty * csupp. For example, KitQty 2 and Supp 3 take 6 units off the
+				// component.
+				csupp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Supp"]).Value), ""));
+				ckitqty = 1f;
+
+				// Get the kit constitution
+				sql = "SELECT * FROM Kit Where KitCode = '" + ckitpart.Replace("'", "''") + "'";
+				// Quotes in the kit code are doubled so that a code containing an apostrophe still
+				// forms valid SQL.
+				kitsrst = pbsdb.OpenRecordset(sql, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+				// lastCost accumulates the per-kit cost of all components. It becomes the kit's
+				// LastCost and feeds its average cost.
+				lastCost = 0f;
+				costtot = 0f;
+
+				// If the kit has no component rows, nothing is changed, the kit itself is not
+				// updated, and "Success" is still returned.
+				if (kitsrst.RecordCount > 0)
+				{
+					kitsrst.MoveFirst();
+					while (!kitsrst.EOF)
+					{
+						// Alter the product records
+						cpart = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)kitsrst.Fields["KitPart"]).Value), "")));
+						usageQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)kitsrst.Fields["KitQty"]).Value), ""));
+						prodrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+						// A component is skipped when its product is missing or when its code does
+						// not compare greater than 20 spaces, which excludes blank codes.
+						if (!prodrst.NoMatch & Operators.CompareString(cpart, Strings.Space(20), false) > 0)
+						{
+							// If EditRec fails, the whole call is aborted with errorMessage.
+							// Records already updated for earlier components stay written.
+							if (Operators.ConditionalCompareObjectEqual(EditRec(prodrst), false, false))
+							{
+								throw new Exception("Error-Edit Kit " + prodrst.Name + "-" + errorMessage);
+							}
+
+							// supp ends up as the component's stock after deduction and is written
+							// to the transaction log.
+							supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+							whqty = 0;
+
+							// A ZeroStock component keeps its stock, value and cost unchanged, and
+							// it adds nothing to lastCost. Its monthly history, consignment
+							// history and log entry are still written.
+							if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["ZeroStock"]).Value), false, false))
+							{
+
+								((_Field)prodrst.Fields["InstkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkqty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+								((_Field)prodrst.Fields["UseQtyMtd"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["UseQtyMtd"]).Value), "")) + (usageQty * csupp * ckitqty);
+								((_Field)prodrst.Fields["UseQtyYtd"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["UseQtyYtd"]).Value), "")) + (usageQty * csupp * ckitqty);
+
+								// With consignment on, the deduction goes to the store's ProdCsgn
+								// row. The product's InStkQty is then set from addCsgn rather than
+								// reduced directly.
+								if (custCsgn)
+								{
+									// The key is the part plus the store code. A missing store row
+									// is created below with only Part and Area set before the
+									// totals are applied.
+									prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), StoreCode, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+									if (!prodcsgnrst.NoMatch)
+									{
+										if (Operators.ConditionalCompareObjectEqual(EditRec(prodcsgnrst), false, false))
+										{
+											throw new Exception("Error-Edit Kit " + prodcsgnrst.Name + "-" + errorMessage);
+										}
+									}
+									else
+									{
+										if (Operators.ConditionalCompareObjectEqual(AddNewRec(prodcsgnrst), false, false))
+										{
+											throw new Exception("Error-AddNew Kit " + prodcsgnrst.Name + "-" + errorMessage);
+										}
+										((_Field)prodcsgnrst.Fields["Part"]).Value = cpart;
+										((_Field)prodcsgnrst.Fields["Area"]).Value = StoreCode;
+									}
+
+									((_Field)prodcsgnrst.Fields["UseQtyMtd"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["UseQtyMtd"]).Value), "")) + (usageQty * csupp * ckitqty);
+									((_Field)prodcsgnrst.Fields["UseQtyYtd"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["UseQtyYtd"]).Value), "")) + (usageQty * csupp * ckitqty);
+									((_Field)prodcsgnrst.Fields["InStkQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) - (usageQty * csupp * ckitqty);
+									// The store row inherits the product's AveCost only while its
+									// own is zero and the product's is positive. The same rule
+									// applies to LastCost below.
+									if (Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), "")) == 0d & Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), "")) > 0d)
+									{
+										((_Field)prodcsgnrst.Fields["AveCost"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+									}
+
+									if (Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["LastCost"]).Value), "")) == 0d & Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["LastCost"]).Value), "")) > 0d)
+									{
+										((_Field)prodcsgnrst.Fields["LastCost"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["LastCost"]).Value), ""));
+									}
+
+									((_Field)prodcsgnrst.Fields["InStkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
+									((_Field)prodcsgnrst.Fields["LocalQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) - Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["CustOrdQty"]).Value), ""));
+									((_Field)prodcsgnrst.Fields["LocalVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["LocalQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
+
+
+
+
+									// The store row must be saved before the warehouse Seek below,
+									// because that Seek moves the current record away from it.
+									if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodcsgnrst), false, false))
+									{
+										throw new Exception("Error-UpdateRec " + prodcsgnrst.Name + "-" + errorMessage);
+									}
+									// whqty becomes the warehouse row's stock, or 0 when that row
+									// is absent. It drives the product's LocalQty and is logged as
+									// WHQty.
+									prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), uCost, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+									if (!prodcsgnrst.NoMatch)
+									{
+										whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkqty"]).Value), ""));
+									}
+									else
+									{
+										whqty = 0;
+									}
+									((_Field)prodrst.Fields["InStkQty"]).Value = RuntimeHelpers.GetObjectValue(addCsgn(cpart, pbsdb));
+								}
+								else
+								{
+									// Not Customer Consignment
+									((_Field)prodrst.Fields["Instkqty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["Instkqty"]).Value), "")) - (usageQty * csupp * ckitqty);
+									// Without consignment, whqty is simply the product's own stock
+									// after deduction.
+									whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InstkQty"]).Value), ""));
+								}
+
+								((_Field)prodrst.Fields["LocalQty"]).Value = whqty - Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["CustOrdQty"]).Value), ""));
+								((_Field)prodrst.Fields["LocalVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["LocalQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+								((_Field)prodrst.Fields["InStkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+								// costtot is the component's cost per kit: AveCost times KitQty,
+								// not multiplied by csupp. For example, AveCost 4.50 and KitQty 2
+								// give 9. With a second component costing 3, the kit's lastCost is
+								// 12.
+								costtot = (float)(Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), "")) * usageQty);
+								lastCost = lastCost + costtot;
+								// Re-read after the deduction or the addCsgn result, so the log
+								// shows stock after the movement.
+								supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+
+								((_Field)prodrst.Fields["LastModified"]).Value = RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["VelvatixDate"]).Value);
+								// A failed save aborts the run. Earlier components remain
+								// deducted.
+								if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodrst), false, false))
+								{
+									throw new Exception("Error-UpdateRec Kit" + prodrst.Name + "-" + errorMessage);
+								}
+							}
+
+							// Update the group's sales
+							month3 = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 4, 2)));
+							// The month and year come from character positions in cmonth. For a
+							// dd/MM/yyyy string, characters 4–5 are the month and 7–10 are the
+							// year.
+							year = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 7, 4)));
+							// ProdGrph is keyed by part, year and month. The first usage in a
+							// month creates the row, and later usage adds to it.
+							prodgrph.Seek("=", RuntimeHelpers.GetObjectValue(cpart), year, month3, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+							if (!prodgrph.NoMatch)
+							{
+								if (Operators.ConditionalCompareObjectEqual(EditRec(prodgrph), false, false))
+								{
+									throw new Exception("Error-UpdateRec Kit " + prodgrph.Name + "-" + errorMessage);
+								}
+							}
+							else
+							{
+								if (Operators.ConditionalCompareObjectEqual(AddNewRec(prodgrph), false, false))
+								{
+									throw new Exception("Error-UpdateRec Kit " + prodgrph.Name + "-" + errorMessage);
+								}
+								((_Field)prodgrph.Fields["Part"]).Value = cpart;
+								((_Field)prodgrph.Fields["Year"]).Value = year;
+								((_Field)prodgrph.Fields["Month"]).Value = month3;
+							}
+							((_Field)prodgrph.Fields["UsageQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodgrph.Fields["UsageQty"]).Value), "")) + (usageQty * csupp * ckitqty);
+							if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodgrph), false, false))
+							{
+								throw new Exception("Error-UpdateRec Kit " + prodgrph.Name + "-" + errorMessage);
+							}
+
+							// Update the consignment group sales
+							month3 = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 4, 2)));
+							year = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 7, 4)));
+							// CsgnGrph is keyed by part, store, year and month. It is updated
+							// whether or not consignment is on.
+							csgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), RuntimeHelpers.GetObjectValue(StoreCode), year, month3, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+							if (!csgnrst.NoMatch)
+							{
+								if (Operators.ConditionalCompareObjectEqual(EditRec(csgnrst), false, false))
+								{
+									throw new Exception(" Error-UpdateRec Kit " + csgnrst.Name + "-" + errorMessage);
+								}
+							}
+							else
+							{
+								if (Operators.ConditionalCompareObjectEqual(AddNewRec(csgnrst), false, false))
+								{
+									throw new Exception("Error-UpdateRec Kit " + csgnrst.Name + "-" + errorMessage);
+								}
+								((_Field)csgnrst.Fields["Part"]).Value = cpart;
+								((_Field)csgnrst.Fields["Area"]).Value = StoreCode;
+								((_Field)csgnrst.Fields["Year"]).Value = year;
+								((_Field)csgnrst.Fields["Month"]).Value = month3;
+							}
+
+							((_Field)csgnrst.Fields["UsageQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)csgnrst.Fields["UsageQty"]).Value), "")) + (usageQty * csupp * ckitqty);
+							if (Operators.ConditionalCompareObjectEqual(UpdateRec(csgnrst), false, false))
+							{
+								throw new Exception("Error-UpdateRec " + csgnrst.Name + "-" + errorMessage);
+							}
+							// Only when SupressKitTrn is false is a KM movement logged for each
+							// component. Its Supp is negative because stock leaves the component.
+							if (Operators.ConditionalCompareObjectEqual(VELVATIXInfo.Fields["SupressKitTrn"].Value, false, false))
+							{
+								AddNewRec(stkTrnRst);
+								((_Field)stkTrnRst.Fields["ID"]).Value = "KM" + Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["InvNo"]).Value), "")));
+								((_Field)stkTrnRst.Fields["Reference"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Reference"]).Value), "")));
+								((_Field)stkTrnRst.Fields["FromArea"]).Value = StoreCode;
+								((_Field)stkTrnRst.Fields["InvNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["InvNo"]).Value), "")));
+								((_Field)stkTrnRst.Fields["DueDate"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["DueDate"]).Value), "")));
+								((_Field)stkTrnRst.Fields["TrnType"]).Value = "KM";
+								((_Field)stkTrnRst.Fields["Part"]).Value = cpart;
+								((_Field)stkTrnRst.Fields["Supp"]).Value = -(usageQty * csupp * ckitqty);
+								((_Field)stkTrnRst.Fields["Cost"]).Value = costtot;
+								((_Field)stkTrnRst.Fields["InStkQty"]).Value = supp;
+								((_Field)stkTrnRst.Fields["WHQty"]).Value = whqty;
+								((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
+								((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
+								// Record the transaction in stktrans
+								UpdateRec(stkTrnRst);
+							}
+						}
+						// Get the next product in the kit
+						kitsrst.MoveNext();
+
+					}
+
+					// Update the main kit now
+					prodrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+					// The kit product itself is only updated when it exists in Product. Otherwise
+					// only the component changes are kept.
+					if (!prodrst.NoMatch)
+					{
+						// whqty and supp are reset so the kit's log entry does not carry values
+						// left over from the last component.
+						whqty = 0;
+						supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+
+						// A ZeroStock kit is not changed, but its KM log entry is still written,
+						// with the Cost taken from WHQty3.
+						if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["ZeroStock"]).Value), false, false))
+						{
+
+							if (Operators.ConditionalCompareObjectEqual(EditRec(prodrst), false, false))
+							{
+								throw new Exception("Error-EditRec Kit " + prodrst.Name + "-" + errorMessage);
+							}
+
+							double curCost;
+							// trnStkQty is the current stock minus the kits being built, and
+							// newStkQty adds them back. The old stock is weighted against the new
+							// cost: for 10 units at 11 plus 2 built at 12, the result is (110 +
+							// 24) / 12 ≈ 11.17.
+							float trnStkQty = (float)((Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""))) - (csupp * ckitqty));
+							float newStkQty = (float)(trnStkQty + (csupp * ckitqty));
+
+							curCost = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+
+							prodrst.Fields["LastCost"].Value = lastCost;
+							// The average is replaced outright by lastCost when there is no
+							// existing cost, when the stock before the build is at most 1, or when
+							// the stock after it is below 1. This keeps negative or near-zero
+							// stock from distorting the average or dividing by zero.
+							if ((curCost == 0) | trnStkQty <= 1 | newStkQty < 1)
+							{
+								prodrst.Fields["AveCost"].Value = lastCost;
+							}
+							else
+							{
+								prodrst.Fields["AveCost"].Value = (trnStkQty * curCost + (csupp * ckitqty) * lastCost) / newStkQty;
+							}
+
+							// The value here uses stock before the kit is added. It is
+							// recalculated at the end after InStkQty changes.
+							prodrst.Fields["InstkVal"].Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(prodrst.Fields["InStkqty"].Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(prodrst.Fields["AveCost"].Value), ""));
+
+							if (custCsgn)
+							{
+								// The kit's store consignment row receives the built quantity. A
+								// missing row is created with Part and Area only.
+								prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), StoreCode, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+								if (!prodcsgnrst.NoMatch)
+								{
+									if (Operators.ConditionalCompareObjectEqual(EditRec(prodcsgnrst), false, false))
+									{
+										throw new Exception("Error-Edit Kit " + prodcsgnrst.Name + "-" + errorMessage);
+									}
+								}
+								else
+								{
+									if (Operators.ConditionalCompareObjectEqual(AddNewRec(prodcsgnrst), false, false))
+									{
+										throw new Exception("Error-AddNew Kit " + prodcsgnrst.Name + "-" + errorMessage);
+									}
+									((_Field)prodcsgnrst.Fields["Part"]).Value = ckitpart;
+									((_Field)prodcsgnrst.Fields["Area"]).Value = StoreCode;
+								}
+								// The store row's cost is averaged with the same fallback rule as
+								// the product, using the store's own AveCost and stock.
+								double trnCost1 = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
+								float trnStkQty2 = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), ""));
+								float newStkQty2 = (float)(trnStkQty + (csupp * ckitqty));
+								((_Field)prodcsgnrst.Fields["InStkQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) + (csupp * ckitqty);
+
+								((_Field)prodcsgnrst.Fields["LastCost"]).Value = lastCost;
+								if ((trnCost1 == 0) | trnStkQty2 <= 1 | newStkQty2 < 1)
+								{
+									((_Field)prodcsgnrst.Fields["AveCost"]).Value = lastCost;
+								}
+								else
+								{
+									((_Field)prodcsgnrst.Fields["AveCost"]).Value = ((trnStkQty2 * trnCost1) + ((csupp * ckitqty) * lastCost)) / newStkQty2;
+								}
+
+								((_Field)prodcsgnrst.Fields["InStkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
+								((_Field)prodcsgnrst.Fields["LocalQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) - Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["CustOrdQty"]).Value), ""));
+								((_Field)prodcsgnrst.Fields["LocalVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["LocalQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
+
+								// This save must happen before the warehouse Seek below, which
+								// moves off this row.
+								if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodcsgnrst), false, false))
+								{
+									throw new Exception("Error-UpdateRec Kit " + prodcsgnrst.Name + "-" + errorMessage);
+								}
+								// The warehouse row's stock becomes whqty for the kit's LocalQty
+								// and log entry, or 0 when that row is absent.
+								prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), uCost, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+								if (!prodcsgnrst.NoMatch)
+								{
+									whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkqty"]).Value), ""));
+								}
+								else
+								{
+									whqty = 0;
+								}
+
+								((_Field)prodrst.Fields["InStkQty"]).Value = RuntimeHelpers.GetObjectValue(addCsgn(ckitpart, pbsdb));
+
+
+							}
+							else
+							{
+								((_Field)prodrst.Fields["Instkqty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["Instkqty"]).Value), "")) + (csupp * ckitqty);
+								// Without consignment, the kit's stock rises by the number built,
+								// and that total becomes whqty.
+								whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InstkQty"]).Value), ""));
+							}
+
+							((_Field)prodrst.Fields["LocalQty"]).Value = whqty - Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["CustOrdQty"]).Value), ""));
+							((_Field)prodrst.Fields["LocalVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["LocalQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+							((_Field)prodrst.Fields["InStkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+							// WHQty3 holds the kit's new AveCost and is logged as the transaction
+							// Cost. It stays 0 when the kit is ZeroStock.
+							WHQty3 = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+							// This is the kit's stock after the build, which is what the log
+							// records.
+							supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+
+							((_Field)prodrst.Fields["LastModified"]).Value = RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["VelvatixDate"]).Value);
+							// A failed save aborts the call. All component deductions are already
+							// written by this point.
+							if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodrst), false, false))
+							{
+								throw new Exception("Error-UpdateRec Kit " + prodrst.Name + "-" + errorMessage);
+							}
+						}
+
+						// Record the transaction in stktrans
+						if (Operators.ConditionalCompareObjectEqual(VELVATIXInfo.Fields["SupressKitTrn"].Value, false, false))
+						{
+							// The kit's KM entry carries a positive Supp, which mirrors the
+							// negative component entries under the same ID and invoice.
+							AddNewRec(stkTrnRst);
+							((_Field)stkTrnRst.Fields["ID"]).Value = "KM" + Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["InvNo"]).Value), "")));
+							((_Field)stkTrnRst.Fields["Reference"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Reference"]).Value), "")));
+							((_Field)stkTrnRst.Fields["FromArea"]).Value = StoreCode;
+							((_Field)stkTrnRst.Fields["InvNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["InvNo"]).Value), "")));
+							((_Field)stkTrnRst.Fields["DueDate"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["DueDate"]).Value), "")));
+							((_Field)stkTrnRst.Fields["TrnType"]).Value = "KM";
+							((_Field)stkTrnRst.Fields["Part"]).Value = ckitpart;
+							((_Field)stkTrnRst.Fields["Supp"]).Value = (csupp * ckitqty);
+							((_Field)stkTrnRst.Fields["Cost"]).Value = WHQty3;
+							((_Field)stkTrnRst.Fields["InStkQty"]).Value = supp;
+							((_Field)stkTrnRst.Fields["WHQty"]).Value = whqty;
+							((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
+							((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
+
+							UpdateRec(stkTrnRst);
+						}
+					}
+
+				}
+
+				// Each recordset opened at the start is closed on the success path before the
+				// status is set.
+				Info.Close();
+				VELVATIXInfo.Close();
+				prodrst.Close();
+				prodgrph.Close();
+				csgnrst.Close();
+				prodcsgnrst.Close();
+				stkTrnRst.Close();
+				status = "Success";
+			}
+			catch (Exception ex2)
+			{
+				// The VB error state is set and then cleared around the handler, so the failure is
+				// reported only through the returned "!" status.
+				ProjectData.SetProjectError(ex2);
+				Exception ex = ex2;
+				Info.Close();
+				VELVATIXInfo.Close();
+				prodrst.Close();
+				prodgrph.Close();
+				prodcsgnrst.Close();
+				stkTrnRst.Close();
+				status = "!" + ex.Message;
+				ProjectData.ClearProjectError();
+			}
+			// Callers should test for a leading "!" rather than for "Success", because the error
+			// text follows the "!".
+			return status;
+		}
+
+	}
+}

@@ -1,0 +1,83 @@
+using System;
+using System.IO;
+using System.Data;
+using System.Windows;
+using System.Windows.Forms;
+using System.Drawing.Printing;
+using Microsoft.VisualBasic;
+
+namespace PeachDBServer
+{
+    public partial class PeachDB
+    {
+        // -------------------------------------------  Rounding
+        double Rounding(double Temp, double RoundTo)
+        {
+            double rounding = Temp;
+            if (RoundTo == .01)
+            {
+                // Conversion.Int floors, so adding half a step first rounds to the nearest cent.
+                // For example, 2.344 + .005 = 2.349, times 100 is 234.9, which floors to 2.34.
+                rounding = Conversion.Int((Temp + .005) * 100) / 100;
+            }
+            // Any RoundTo other than exactly .01 or .05 returns Temp unchanged.
+            if (RoundTo == .05)
+            {
+                // Rounds to the nearest twentieth. For example, 1.12 + .025 = 1.145, times 20 is
+                // 22.9, which floors to 22, giving 1.10.
+                rounding = Conversion.Int((Temp + .025) * 20) / 20;
+            }
+            return rounding;
+        }
+
+        // -------------------------------------------  JSON BUILD STRING
+        string f(string s)
+        {
+            return "\"" + s + "\":";
+        }
+
+        // -------------------------------------------  JSON BUILD VAL
+        string v(string s)
+        {
+            return "\"" + s + "\"";
+        }
+
+        // -------------------------------------------  fnPad
+        string fnPad(string fld)
+        {
+            if (Information.IsDBNull(fld))
+            {
+                fld = "";
+            }
+            string fnPad = Strings.Trim(fld);
+            // The check uses the untrimmed value, so only null or empty input becomes a single
+            // space. Whitespace-only input trims to "".
+            if (fld == null || fld == "")
+            {
+                fnPad = " ";
+            }
+            return fnPad;
+        }
+
+        // -------------------------------------------------------------- Start UpdateCustomerOrderDS
+        public string UpdateCustomerOrderDS(DataSet ds, string DBLocation)
+        {
+            string resombs;
+            // testing code
+            if (System.IO.File.Exists(@"c:\pbsvb\peachordertest4.xml"))
+            {
+                System.Data.DataTable dt;
+                StreamReader reader = System.IO.File.OpenText(@"c:\pbsvb\peachordertest4.xml");
+                string fileContents = reader.ReadToEnd();
+                dt = new System.Data.DataTable();
+                System.IO.StringReader stringreader = new System.IO.StringReader(fileContents);
+                // The file's rows are merged into the caller's DataSet, so they are saved along
+                // with it.
+                ds.ReadXml(stringreader, XmlReadMode.InferSchema);
+                reader.Close();
+            }
+            resombs = this.UpdateCustomerOrder(ds, DBLocation);
+            return resombs;
+        }
+    }
+}
