@@ -2,6 +2,7 @@ using DAO;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System;
+using System.Data;
 using System.Reflection;
 using System.Runtime.CompilerServices;
 
@@ -515,6 +516,92 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 			// Callers should test for a leading "!" rather than for "Success", because the error
 			// text follows the "!".
 			return status;
+		}
+
+		// The message of the last record step that failed.
+		string errorMessage = "";
+
+		// Each record step answers true, or false with the exception's message in errorMessage.
+		bool EditRec(Recordset rst)
+		{
+			return RecStep(rst.Edit);
+		}
+
+		bool AddNewRec(Recordset rst)
+		{
+			return RecStep(rst.AddNew);
+		}
+
+		bool UpdateRec(Recordset rst)
+		{
+			return RecStep(rst.Update);
+		}
+
+		bool RecStep(Action step)
+		{
+			try
+			{
+				step();
+				return true;
+			}
+			catch (Exception ex)
+			{
+				errorMessage = ex.Message;
+				return false;
+			}
+		}
+
+		// The part's stock summed over all its ProdCsgn rows, which is what the product's InStkQty
+		// becomes under consignment.
+		double addCsgn(string part, Database pbsdb)
+		{
+			double total = 0;
+			Recordset csgn = pbsdb.OpenRecordset("ProdCsgn", Missing.Value, Missing.Value, Missing.Value);
+			csgn.Index = "Part";
+			csgn.Seek("=", part);
+			if (!csgn.NoMatch)
+			{
+				while (!csgn.EOF && Operators.CompareString(Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(((_Field)csgn.Fields["Part"]).Value, ""))), part, true) == 0)
+				{
+					total += Conversion.Val(Operators.ConcatenateObject(((_Field)csgn.Fields["InStkQty"]).Value, ""));
+					csgn.MoveNext();
+				}
+			}
+			csgn.Close();
+			return total;
+		}
+
+		// -------------------------------------------------------------- GetDS
+		// The rows of the query sql on the database file db, as a DataSet table named tbl.
+		public DataSet GetDS(string sql, string db, string tbl)
+		{
+			Database pbsdb = new DBEngine().OpenDatabase(db);
+			try
+			{
+				Recordset rst = pbsdb.OpenRecordset(sql, Missing.Value, Missing.Value, Missing.Value);
+				DataSet ds = new DataSet();
+				DataTable table = ds.Tables.Add(tbl);
+				for (int i = 0; i < rst.Fields.Count; i++)
+				{
+					table.Columns.Add(rst.Fields[i].Name, typeof(object));
+				}
+				while (!rst.EOF)
+				{
+					DataRow row = table.NewRow();
+					for (int i = 0; i < rst.Fields.Count; i++)
+					{
+						row[i] = rst.Fields[i].Value;
+					}
+					table.Rows.Add(row);
+					rst.MoveNext();
+				}
+				rst.Close();
+				return ds;
+			}
+			finally
+			{
+				pbsdb.Close();
+			}
 		}
 
 	}

@@ -1,9 +1,11 @@
+using DAO;
 using System;
 using System.IO;
 using System.Data;
 using System.Windows;
 using System.Windows.Forms;
 using System.Drawing.Printing;
+using System.Reflection;
 using Microsoft.VisualBasic;
 
 namespace PeachDBServer
@@ -78,6 +80,60 @@ namespace PeachDBServer
             }
             resombs = this.UpdateCustomerOrder(ds, DBLocation);
             return resombs;
+        }
+
+        // -------------------------------------------------------------- Start UpdateCustomerOrder
+        // Stores each line of the order (the first table of ds) in CustOrd and builds the kit on
+        // it, if its part is one. Answers "Success", or "!" and the message.
+        string UpdateCustomerOrder(DataSet ds, string DBLocation)
+        {
+            string status = "Success";
+            Database pbsdb = null;
+            Recordset ps = null;
+            try
+            {
+                pbsdb = new DBEngine().OpenDatabase(DBLocation + "\\Velvatix.mdb");
+                ps = pbsdb.OpenRecordset("CustOrd", Missing.Value, Missing.Value, Missing.Value);
+                foreach (DataRow line in ds.Tables[0].Rows)
+                {
+                    if (!AddNewRec(ps))
+                    {
+                        throw new Exception("Error-AddNew " + ps.Name + "-" + errorMessage);
+                    }
+                    foreach (string name in new[] { "StoreCode", "InvNo", "Reference", "Part", "DueDate", "BatchNo", "Source" })
+                    {
+                        ((_Field)ps.Fields[name]).Value = fnPad(Convert.ToString(line[name]));
+                    }
+                    ((_Field)ps.Fields["Supp"]).Value = Conversion.Val(Convert.ToString(line["Supp"]));
+                    if (!UpdateRec(ps))
+                    {
+                        throw new Exception("Error-UpdateRec " + ps.Name + "-" + errorMessage);
+                    }
+                    // The line just stored is the table's last record.
+                    ps.MoveLast();
+                    status = UpdateProductKits(Convert.ToString(((_Field)ps.Fields["StoreCode"]).Value), pbsdb, ps);
+                    if (status.StartsWith("!"))
+                    {
+                        break;
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                status = "!" + ex.Message;
+            }
+            finally
+            {
+                if (ps != null)
+                {
+                    ps.Close();
+                }
+                if (pbsdb != null)
+                {
+                    pbsdb.Close();
+                }
+            }
+            return status;
         }
     }
 }
