@@ -395,7 +395,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								// the product, using the store's own AveCost and stock.
 								double trnCost1 = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
 								float trnStkQty2 = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), ""));
-								float newStkQty2 = (float)(trnStkQty + (csupp * ckitqty));
+								float newStkQty2 = (float)(trnStkQty2 + (csupp * ckitqty));
 								((_Field)prodcsgnrst.Fields["InStkQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) + (csupp * ckitqty);
 
 								((_Field)prodcsgnrst.Fields["LastCost"]).Value = lastCost;
