@@ -131,9 +131,9 @@ namespace DAO
     {
         readonly SqliteConnection connection;
         readonly string table;          // the table of a table-type recordset; null for SQL
-        internal List<string> Columns = new List<string>();
-        List<object[]> rows = new List<object[]>();
-        List<long> rowids = new List<long>();
+        internal List<string> Columns;
+        List<object[]> rows;
+        List<long> rowids;
         int position;
         string index;
         List<string> indexColumns = new List<string>();
@@ -149,7 +149,7 @@ namespace DAO
             if (table == null)
                 Load(name);
             else
-                Load("SELECT rowid, * FROM [" + table + "]" + OrderBy());
+                LoadTable();
         }
 
         public string Name { get; private set; }
@@ -185,7 +185,7 @@ namespace DAO
                 if (indexColumns.Count == 0)
                     throw new ArgumentException("'" + value + "' isn't an index in this table.");
                 index = value;
-                Load("SELECT rowid, * FROM [" + table + "]" + OrderBy());
+                LoadTable();
             }
         }
 
@@ -200,7 +200,7 @@ namespace DAO
             object found;
             using (var command = Command("SELECT rowid FROM [" + table + "] WHERE " + where + OrderBy() + " LIMIT 1", keys))
                 found = command.ExecuteScalar();
-            Load("SELECT rowid, * FROM [" + table + "]" + OrderBy());
+            LoadTable();
             NoMatch = found == null;
             position = NoMatch ? rows.Count : rowids.IndexOf((long)found);
         }
@@ -321,6 +321,11 @@ namespace DAO
                 reader.Read();
                 rows[at] = Enumerable.Range(0, reader.FieldCount).Select(reader.GetValue).ToArray();
             }
+        }
+
+        void LoadTable()
+        {
+            Load("SELECT rowid, * FROM [" + table + "]" + OrderBy());
         }
 
         // Reads the records of sql; a table's rowid comes first and is kept apart.
