@@ -115,10 +115,11 @@ Public Class QueryMain
 
     Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
         Cursor = Cursors.WaitCursor
-        Dim StrFS As New FileStream(txtExportFile.Text, FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite)
-        Dim StrSW As New StreamWriter(StrFS)
+        Dim StrSW As StreamWriter = Nothing
 
         Try
+            Dim StrFS As New FileStream(txtExportFile.Text, FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite)
+            StrSW = New StreamWriter(StrFS)
             ' Before any query has run, ds is Nothing and this throws into the Catch below. With
             ' no rows, the file created above is left empty.
             If ds.Tables(0).Rows.Count > 0 Then
@@ -162,6 +163,8 @@ Public Class QueryMain
                         'Add to comma separated list
                         STR &= ED & ","
                     Next II
+                    'Delete last comma
+                    STR = Mid(STR, 1, STR.Length() - 1)
 
                     'Write to file
                     StrSW.WriteLine(STR)
@@ -173,8 +176,9 @@ Public Class QueryMain
         End Try
 
 
-        ' Closing the writer also closes the FileStream under it.
-        StrSW.Close()
+        ' Closing the writer also closes the FileStream under it. There is none when the path
+        ' could not be opened.
+        If StrSW IsNot Nothing Then StrSW.Close()
         Cursor = Cursors.Default
     End Sub
 End Class

@@ -68,20 +68,25 @@ Public Class QueryMainTests
     End Sub
 
     <Fact>
-    Public Sub ExportWritesTheRowsAsCsvOrSaysThereIsNoQuery()
+    Public Sub ExportWritesTheRowsAsCsvOrSaysWhyNot()
         Dim csv = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         RunOnUi(Sub()
                     Dim query = Connected()
+                    query.txtExportFile.Text = Path.Combine(csv, "no folder.csv")
+                    query.btnExport.PerformClick()
+                    Assert.Contains("Could not find", Messages.Single())
+                    Assert.Equal(Cursors.Default, query.Cursor)
+
                     query.txtExportFile.Text = csv
                     query.btnExport.PerformClick()
-                    Assert.Single(Messages)
+                    Assert.Equal(2, Messages.Count)
                     Assert.Equal("...", query.lblStatus.Text)
 
                     query.TextBox1.Text = "SELECT PART, INSTKQTY FROM PRODUCT"
                     query.Button2.PerformClick()
                     query.btnExport.PerformClick()
                     Assert.Equal("Completed...", query.lblStatus.Text)
-                    Assert.Equal({"Part,InStkQty", "BOLT M6,100,", "NUT M6,50,"}, File.ReadAllLines(csv))
+                    Assert.Equal({"Part,InStkQty", "BOLT M6,100", "NUT M6,50"}, File.ReadAllLines(csv))
                 End Sub)
     End Sub
 End Class
