@@ -343,11 +343,10 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							}
 
 							double curCost;
-							// trnStkQty is the current stock minus the kits being built, and
-							// newStkQty adds them back. The old stock is weighted against the new
-							// cost: for 10 units at 11 plus 2 built at 12, the result is (110 +
-							// 24) / 12 ≈ 11.17.
-							float trnStkQty = (float)((Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""))) - (csupp * ckitqty));
+							// trnStkQty is the stock before the build, and newStkQty adds the kits
+							// being built. The old stock is weighted against the new cost: for 10
+							// units at 11 plus 2 built at 12, the result is (110 + 24) / 12 ≈ 11.17.
+							float trnStkQty = (float)(Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), "")));
 							float newStkQty = (float)(trnStkQty + (csupp * ckitqty));
 
 							curCost = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));

@@ -67,7 +67,7 @@ public class PeachDBTests
     }
 
     [Theory]
-    [InlineData(11, 134.0 / 12)] // (10 x 11 + 2 x 12) / 12
+    [InlineData(11, 156.0 / 14)] // (12 x 11 + 2 x 12) / 14
     [InlineData(0, 12)]          // no cost yet: the components' cost a kit
     public void TheKitsCostIsAveragedOverItsStock(double aveCost, double expected)
     {
