@@ -26,7 +26,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 			// Only the current record of Info is read. CsgnYN, CsgnWH and Pbsdate are taken from
 			// whichever row the recordset opens on.
 			DAO.Recordset Info = pbsdb.OpenRecordset("Info", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
-			Recordset kitsrst;
+			Recordset kitsrst = null;
 			double whqty;
 			string cmonth;
 			// VELVATIXInfo is read only for SupressKitTrn, again from its current record.
@@ -121,10 +121,11 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							// to the transaction log.
 							supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
 							whqty = 0;
+							costtot = 0f;
 
 							// A ZeroStock component keeps its stock, value and cost unchanged, and
 							// it adds nothing to lastCost. Its monthly history, consignment
-							// history and log entry are still written.
+							// history and log entry (with Cost 0) are still written.
 							if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["ZeroStock"]).Value), false, false))
 							{
 
@@ -298,7 +299,10 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							// component. Its Supp is negative because stock leaves the component.
 							if (Operators.ConditionalCompareObjectEqual(VELVATIXInfo.Fields["SupressKitTrn"].Value, false, false))
 							{
-								AddNewRec(stkTrnRst);
+								if (Operators.ConditionalCompareObjectEqual(AddNewRec(stkTrnRst), false, false))
+								{
+									throw new Exception("Error-AddNew Kit " + stkTrnRst.Name + "-" + errorMessage);
+								}
 								((_Field)stkTrnRst.Fields["ID"]).Value = "KM" + Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["InvNo"]).Value), "")));
 								((_Field)stkTrnRst.Fields["Reference"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Reference"]).Value), "")));
 								((_Field)stkTrnRst.Fields["FromArea"]).Value = StoreCode;
@@ -313,7 +317,10 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
 								((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
 								// Record the transaction in stktrans
-								UpdateRec(stkTrnRst);
+								if (Operators.ConditionalCompareObjectEqual(UpdateRec(stkTrnRst), false, false))
+								{
+									throw new Exception("Error-UpdateRec Kit " + stkTrnRst.Name + "-" + errorMessage);
+								}
 							}
 						}
 						// Get the next product in the kit
@@ -465,7 +472,10 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 						{
 							// The kit's KM entry carries a positive Supp, which mirrors the
 							// negative component entries under the same ID and invoice.
-							AddNewRec(stkTrnRst);
+							if (Operators.ConditionalCompareObjectEqual(AddNewRec(stkTrnRst), false, false))
+							{
+								throw new Exception("Error-AddNew Kit " + stkTrnRst.Name + "-" + errorMessage);
+							}
 							((_Field)stkTrnRst.Fields["ID"]).Value = "KM" + Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["InvNo"]).Value), "")));
 							((_Field)stkTrnRst.Fields["Reference"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Reference"]).Value), "")));
 							((_Field)stkTrnRst.Fields["FromArea"]).Value = StoreCode;
@@ -480,7 +490,10 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
 							((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
 
-							UpdateRec(stkTrnRst);
+							if (Operators.ConditionalCompareObjectEqual(UpdateRec(stkTrnRst), false, false))
+							{
+								throw new Exception("Error-UpdateRec Kit " + stkTrnRst.Name + "-" + errorMessage);
+							}
 						}
 					}
 
@@ -495,6 +508,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 				csgnrst.Close();
 				prodcsgnrst.Close();
 				stkTrnRst.Close();
+				kitsrst.Close();
 				status = "Success";
 			}
 			catch (Exception ex2)
@@ -507,8 +521,10 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 				VELVATIXInfo.Close();
 				prodrst.Close();
 				prodgrph.Close();
+				csgnrst.Close();
 				prodcsgnrst.Close();
 				stkTrnRst.Close();
+				kitsrst?.Close();
 				status = "!" + ex.Message;
 				ProjectData.ClearProjectError();
 			}

@@ -71,12 +71,12 @@ namespace PeachDBServer
                 System.Data.DataTable dt;
                 StreamReader reader = System.IO.File.OpenText(@"c:\pbsvb\peachordertest4.xml");
                 string fileContents = reader.ReadToEnd();
+                reader.Close();
                 dt = new System.Data.DataTable();
                 System.IO.StringReader stringreader = new System.IO.StringReader(fileContents);
                 // The file's rows are merged into the caller's DataSet, so they are saved along
                 // with it.
                 ds.ReadXml(stringreader, XmlReadMode.InferSchema);
-                reader.Close();
             }
             resombs = this.UpdateCustomerOrder(ds, DBLocation);
             return resombs;
