@@ -20,7 +20,7 @@ namespace PeachDBServer
 private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 		{
 			Recordset csgnrst;
-			string uCost = "";
+			string csgnWH = "";
 
 			bool custCsgn;
 			// Only the current record of Info is read. CsgnYN, CsgnWH and Pbsdate are taken from
@@ -43,7 +43,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 			csgnrst = pbsdb.OpenRecordset("CsgnGrph", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
 			csgnrst.Index = "Part";
 			float costtot;
-			float supp;
+			float inStkQty;
 			float lastCost;
 			string sql;
 			float usageQty;
@@ -52,25 +52,25 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 			string ckitpart;
 			float ckitqty;
 			string status;
-			int month3;
+			int month;
 			int year;
-			double WHQty3 = default(double);
+			double kitCost = 0;
 			try
 			{
 				// ProdCsgn is keyed by part plus area. The area is either the store code or the
-				// consignment warehouse code held in uCost.
+				// consignment warehouse code held in csgnWH.
 				prodcsgnrst.Index = "Part";
-				// When consignment is on, uCost holds the trimmed CsgnWH code. It is later used as
+				// When consignment is on, csgnWH holds the trimmed CsgnWH code. It is later used as
 				// the area key to find the warehouse row, whose quantity is recorded as whqty.
 				if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["CsgnYN"]).Value), true, false))
 				{
 					custCsgn = true;
-					uCost = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["CsgnWH"]).Value), "")));
+					csgnWH = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["CsgnWH"]).Value), "")));
 				}
 				else
 				{
 					custCsgn = false;
-					uCost = "";
+					csgnWH = "";
 				}
 
 				// The date is fixed to dd/MM/yyyy so that Mid(4,2) yields the month and Mid(7,4)
@@ -117,9 +117,9 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								throw new Exception("Error-Edit Kit " + prodrst.Name + "-" + errorMessage);
 							}
 
-							// supp ends up as the component's stock after deduction and is written
+							// inStkQty ends up as the component's stock after deduction and is written
 							// to the transaction log.
-							supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+							inStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
 							whqty = 0;
 							costtot = 0f;
 
@@ -191,7 +191,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 									// whqty becomes the warehouse row's stock, or 0 when that row
 									// is absent. It drives the product's LocalQty and is logged as
 									// WHQty.
-									prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), uCost, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+									prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), csgnWH, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
 									if (!prodcsgnrst.NoMatch)
 									{
 										whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkqty"]).Value), ""));
@@ -222,7 +222,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								lastCost = lastCost + costtot;
 								// Re-read after the deduction or the addCsgn result, so the log
 								// shows stock after the movement.
-								supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+								inStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
 
 								((_Field)prodrst.Fields["LastModified"]).Value = RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["VelvatixDate"]).Value);
 								// A failed save aborts the run. Earlier components remain
@@ -234,14 +234,14 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							}
 
 							// Update the group's sales
-							month3 = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 4, 2)));
+							month = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 4, 2)));
 							// The month and year come from character positions in cmonth. For a
 							// dd/MM/yyyy string, characters 4–5 are the month and 7–10 are the
 							// year.
 							year = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 7, 4)));
 							// ProdGrph is keyed by part, year and month. The first usage in a
 							// month creates the row, and later usage adds to it.
-							prodgrph.Seek("=", RuntimeHelpers.GetObjectValue(cpart), year, month3, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+							prodgrph.Seek("=", RuntimeHelpers.GetObjectValue(cpart), year, month, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
 							if (!prodgrph.NoMatch)
 							{
 								if (Operators.ConditionalCompareObjectEqual(EditRec(prodgrph), false, false))
@@ -257,7 +257,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								}
 								((_Field)prodgrph.Fields["Part"]).Value = cpart;
 								((_Field)prodgrph.Fields["Year"]).Value = year;
-								((_Field)prodgrph.Fields["Month"]).Value = month3;
+								((_Field)prodgrph.Fields["Month"]).Value = month;
 							}
 							((_Field)prodgrph.Fields["UsageQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodgrph.Fields["UsageQty"]).Value), "")) + (usageQty * csupp * ckitqty);
 							if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodgrph), false, false))
@@ -266,11 +266,11 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							}
 
 							// Update the consignment group sales
-							month3 = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 4, 2)));
+							month = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 4, 2)));
 							year = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 7, 4)));
 							// CsgnGrph is keyed by part, store, year and month. It is updated
 							// whether or not consignment is on.
-							csgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), RuntimeHelpers.GetObjectValue(StoreCode), year, month3, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+							csgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), RuntimeHelpers.GetObjectValue(StoreCode), year, month, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
 							if (!csgnrst.NoMatch)
 							{
 								if (Operators.ConditionalCompareObjectEqual(EditRec(csgnrst), false, false))
@@ -287,7 +287,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								((_Field)csgnrst.Fields["Part"]).Value = cpart;
 								((_Field)csgnrst.Fields["Area"]).Value = StoreCode;
 								((_Field)csgnrst.Fields["Year"]).Value = year;
-								((_Field)csgnrst.Fields["Month"]).Value = month3;
+								((_Field)csgnrst.Fields["Month"]).Value = month;
 							}
 
 							((_Field)csgnrst.Fields["UsageQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)csgnrst.Fields["UsageQty"]).Value), "")) + (usageQty * csupp * ckitqty);
@@ -312,7 +312,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								((_Field)stkTrnRst.Fields["Part"]).Value = cpart;
 								((_Field)stkTrnRst.Fields["Supp"]).Value = -(usageQty * csupp * ckitqty);
 								((_Field)stkTrnRst.Fields["Cost"]).Value = costtot;
-								((_Field)stkTrnRst.Fields["InStkQty"]).Value = supp;
+								((_Field)stkTrnRst.Fields["InStkQty"]).Value = inStkQty;
 								((_Field)stkTrnRst.Fields["WHQty"]).Value = whqty;
 								((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
 								((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
@@ -334,13 +334,13 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 					// only the component changes are kept.
 					if (!prodrst.NoMatch)
 					{
-						// whqty and supp are reset so the kit's log entry does not carry values
+						// whqty and inStkQty are reset so the kit's log entry does not carry values
 						// left over from the last component.
 						whqty = 0;
-						supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+						inStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
 
 						// A ZeroStock kit is not changed, but its KM log entry is still written,
-						// with the Cost taken from WHQty3.
+						// with the Cost taken from kitCost.
 						if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["ZeroStock"]).Value), false, false))
 						{
 
@@ -399,19 +399,19 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								}
 								// The store row's cost is averaged with the same fallback rule as
 								// the product, using the store's own AveCost and stock.
-								double trnCost1 = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
-								float trnStkQty2 = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), ""));
-								float newStkQty2 = (float)(trnStkQty2 + (csupp * ckitqty));
+								double csgnCost = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
+								float csgnStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), ""));
+								float newCsgnStkQty = (float)(csgnStkQty + (csupp * ckitqty));
 								((_Field)prodcsgnrst.Fields["InStkQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) + (csupp * ckitqty);
 
 								((_Field)prodcsgnrst.Fields["LastCost"]).Value = lastCost;
-								if ((trnCost1 == 0) | trnStkQty2 <= 1 | newStkQty2 < 1)
+								if ((csgnCost == 0) | csgnStkQty <= 1 | newCsgnStkQty < 1)
 								{
 									((_Field)prodcsgnrst.Fields["AveCost"]).Value = lastCost;
 								}
 								else
 								{
-									((_Field)prodcsgnrst.Fields["AveCost"]).Value = ((trnStkQty2 * trnCost1) + ((csupp * ckitqty) * lastCost)) / newStkQty2;
+									((_Field)prodcsgnrst.Fields["AveCost"]).Value = ((csgnStkQty * csgnCost) + ((csupp * ckitqty) * lastCost)) / newCsgnStkQty;
 								}
 
 								((_Field)prodcsgnrst.Fields["InStkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
@@ -426,7 +426,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								}
 								// The warehouse row's stock becomes whqty for the kit's LocalQty
 								// and log entry, or 0 when that row is absent.
-								prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), uCost, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+								prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), csgnWH, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
 								if (!prodcsgnrst.NoMatch)
 								{
 									whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkqty"]).Value), ""));
@@ -451,12 +451,12 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							((_Field)prodrst.Fields["LocalQty"]).Value = whqty - Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["CustOrdQty"]).Value), ""));
 							((_Field)prodrst.Fields["LocalVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["LocalQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
 							((_Field)prodrst.Fields["InStkVal"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), "")) * Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
-							// WHQty3 holds the kit's new AveCost and is logged as the transaction
+							// kitCost holds the kit's new AveCost and is logged as the transaction
 							// Cost. It stays 0 when the kit is ZeroStock.
-							WHQty3 = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
+							kitCost = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
 							// This is the kit's stock after the build, which is what the log
 							// records.
-							supp = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+							inStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
 
 							((_Field)prodrst.Fields["LastModified"]).Value = RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["VelvatixDate"]).Value);
 							// A failed save aborts the call. All component deductions are already
@@ -484,8 +484,8 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							((_Field)stkTrnRst.Fields["TrnType"]).Value = "KM";
 							((_Field)stkTrnRst.Fields["Part"]).Value = ckitpart;
 							((_Field)stkTrnRst.Fields["Supp"]).Value = (csupp * ckitqty);
-							((_Field)stkTrnRst.Fields["Cost"]).Value = WHQty3;
-							((_Field)stkTrnRst.Fields["InStkQty"]).Value = supp;
+							((_Field)stkTrnRst.Fields["Cost"]).Value = kitCost;
+							((_Field)stkTrnRst.Fields["InStkQty"]).Value = inStkQty;
 							((_Field)stkTrnRst.Fields["WHQty"]).Value = whqty;
 							((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
 							((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
@@ -511,12 +511,11 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 				kitsrst.Close();
 				status = "Success";
 			}
-			catch (Exception ex2)
+			catch (Exception ex)
 			{
 				// The VB error state is set and then cleared around the handler, so the failure is
 				// reported only through the returned "!" status.
-				ProjectData.SetProjectError(ex2);
-				Exception ex = ex2;
+				ProjectData.SetProjectError(ex);
 				Info.Close();
 				VELVATIXInfo.Close();
 				prodrst.Close();
