@@ -64,22 +64,18 @@ namespace PeachDBServer
         // -------------------------------------------------------------- Start UpdateCustomerOrderDS
         public string UpdateCustomerOrderDS(DataSet ds, string DBLocation)
         {
-            string resombs;
             // testing code
             if (System.IO.File.Exists(@"c:\pbsvb\peachordertest4.xml"))
             {
-                System.Data.DataTable dt;
                 StreamReader reader = System.IO.File.OpenText(@"c:\pbsvb\peachordertest4.xml");
                 string fileContents = reader.ReadToEnd();
                 reader.Close();
-                dt = new System.Data.DataTable();
                 System.IO.StringReader stringreader = new System.IO.StringReader(fileContents);
                 // The file's rows are merged into the caller's DataSet, so they are saved along
                 // with it.
                 ds.ReadXml(stringreader, XmlReadMode.InferSchema);
             }
-            resombs = this.UpdateCustomerOrder(ds, DBLocation);
-            return resombs;
+            return this.UpdateCustomerOrder(ds, DBLocation);
         }
 
         // -------------------------------------------------------------- Start UpdateCustomerOrder
