@@ -25,22 +25,22 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 			bool custCsgn;
 			// Only the current record of Info is read. CsgnYN, CsgnWH and Pbsdate are taken from
 			// whichever row the recordset opens on.
-			DAO.Recordset Info = pbsdb.OpenRecordset("Info", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			DAO.Recordset Info = pbsdb.OpenRecordset("Info", Missing.Value, Missing.Value, Missing.Value);
 			Recordset kitsrst = null;
 			double whqty;
 			string cmonth;
 			// VELVATIXInfo is read only for SupressKitTrn, again from its current record.
-			DAO.Recordset VELVATIXInfo = pbsdb.OpenRecordset("VELVATIXInfo", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			DAO.Recordset VELVATIXInfo = pbsdb.OpenRecordset("VELVATIXInfo", Missing.Value, Missing.Value, Missing.Value);
 			Recordset prodgrph;
-			Recordset prodrst = pbsdb.OpenRecordset("Product", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
-			Recordset prodcsgnrst = pbsdb.OpenRecordset("ProdCsgn", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
-			Recordset stkTrnRst = pbsdb.OpenRecordset("Stktrans", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			Recordset prodrst = pbsdb.OpenRecordset("Product", Missing.Value, Missing.Value, Missing.Value);
+			Recordset prodcsgnrst = pbsdb.OpenRecordset("ProdCsgn", Missing.Value, Missing.Value, Missing.Value);
+			Recordset stkTrnRst = pbsdb.OpenRecordset("Stktrans", Missing.Value, Missing.Value, Missing.Value);
 			// Product is searched by Seek on the Part index. Seek needs a table-type recordset
 			// with an index set first.
 			prodrst.Index = "Part";
-			prodgrph = pbsdb.OpenRecordset("ProdGrph", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			prodgrph = pbsdb.OpenRecordset("ProdGrph", Missing.Value, Missing.Value, Missing.Value);
 			prodgrph.Index = "Part";
-			csgnrst = pbsdb.OpenRecordset("CsgnGrph", RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+			csgnrst = pbsdb.OpenRecordset("CsgnGrph", Missing.Value, Missing.Value, Missing.Value);
 			csgnrst.Index = "Part";
 			float costtot;
 			float inStkQty;
@@ -89,7 +89,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 				sql = "SELECT * FROM Kit Where KitCode = '" + ckitpart.Replace("'", "''") + "'";
 				// Quotes in the kit code are doubled so that a code containing an apostrophe still
 				// forms valid SQL.
-				kitsrst = pbsdb.OpenRecordset(sql, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+				kitsrst = pbsdb.OpenRecordset(sql, Missing.Value, Missing.Value, Missing.Value);
 				// lastCost accumulates the per-kit cost of all components. It becomes the kit's
 				// LastCost and feeds its average cost.
 				lastCost = 0f;
@@ -105,14 +105,14 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 						// Alter the product records
 						cpart = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)kitsrst.Fields["KitPart"]).Value), "")));
 						usageQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)kitsrst.Fields["KitQty"]).Value), ""));
-						prodrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+						prodrst.Seek("=", cpart);
 						// A component is skipped when its product is missing or when its code does
 						// not compare greater than 20 spaces, which excludes blank codes.
 						if (!prodrst.NoMatch & Operators.CompareString(cpart, Strings.Space(20), false) > 0)
 						{
 							// If EditRec fails, the whole call is aborted with errorMessage.
 							// Records already updated for earlier components stay written.
-							if (Operators.ConditionalCompareObjectEqual(EditRec(prodrst), false, false))
+							if (!EditRec(prodrst))
 							{
 								throw new Exception("Error-Edit Kit " + prodrst.Name + "-" + errorMessage);
 							}
@@ -141,17 +141,17 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 									// The key is the part plus the store code. A missing store row
 									// is created below with only Part and Area set before the
 									// totals are applied.
-									prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), StoreCode, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+									prodcsgnrst.Seek("=", cpart, StoreCode);
 									if (!prodcsgnrst.NoMatch)
 									{
-										if (Operators.ConditionalCompareObjectEqual(EditRec(prodcsgnrst), false, false))
+										if (!EditRec(prodcsgnrst))
 										{
 											throw new Exception("Error-Edit Kit " + prodcsgnrst.Name + "-" + errorMessage);
 										}
 									}
 									else
 									{
-										if (Operators.ConditionalCompareObjectEqual(AddNewRec(prodcsgnrst), false, false))
+										if (!AddNewRec(prodcsgnrst))
 										{
 											throw new Exception("Error-AddNew Kit " + prodcsgnrst.Name + "-" + errorMessage);
 										}
@@ -184,14 +184,14 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 
 									// The store row must be saved before the warehouse Seek below,
 									// because that Seek moves the current record away from it.
-									if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodcsgnrst), false, false))
+									if (!UpdateRec(prodcsgnrst))
 									{
 										throw new Exception("Error-UpdateRec " + prodcsgnrst.Name + "-" + errorMessage);
 									}
 									// whqty becomes the warehouse row's stock, or 0 when that row
 									// is absent. It drives the product's LocalQty and is logged as
 									// WHQty.
-									prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), csgnWH, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+									prodcsgnrst.Seek("=", cpart, csgnWH);
 									if (!prodcsgnrst.NoMatch)
 									{
 										whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkqty"]).Value), ""));
@@ -200,7 +200,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 									{
 										whqty = 0;
 									}
-									((_Field)prodrst.Fields["InStkQty"]).Value = RuntimeHelpers.GetObjectValue(addCsgn(cpart, pbsdb));
+									((_Field)prodrst.Fields["InStkQty"]).Value = addCsgn(cpart, pbsdb);
 								}
 								else
 								{
@@ -227,7 +227,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								((_Field)prodrst.Fields["LastModified"]).Value = RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["VelvatixDate"]).Value);
 								// A failed save aborts the run. Earlier components remain
 								// deducted.
-								if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodrst), false, false))
+								if (!UpdateRec(prodrst))
 								{
 									throw new Exception("Error-UpdateRec Kit" + prodrst.Name + "-" + errorMessage);
 								}
@@ -241,17 +241,17 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							year = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 7, 4)));
 							// ProdGrph is keyed by part, year and month. The first usage in a
 							// month creates the row, and later usage adds to it.
-							prodgrph.Seek("=", RuntimeHelpers.GetObjectValue(cpart), year, month, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+							prodgrph.Seek("=", cpart, year, month);
 							if (!prodgrph.NoMatch)
 							{
-								if (Operators.ConditionalCompareObjectEqual(EditRec(prodgrph), false, false))
+								if (!EditRec(prodgrph))
 								{
 									throw new Exception("Error-UpdateRec Kit " + prodgrph.Name + "-" + errorMessage);
 								}
 							}
 							else
 							{
-								if (Operators.ConditionalCompareObjectEqual(AddNewRec(prodgrph), false, false))
+								if (!AddNewRec(prodgrph))
 								{
 									throw new Exception("Error-UpdateRec Kit " + prodgrph.Name + "-" + errorMessage);
 								}
@@ -260,7 +260,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								((_Field)prodgrph.Fields["Month"]).Value = month;
 							}
 							((_Field)prodgrph.Fields["UsageQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodgrph.Fields["UsageQty"]).Value), "")) + (usageQty * csupp * ckitqty);
-							if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodgrph), false, false))
+							if (!UpdateRec(prodgrph))
 							{
 								throw new Exception("Error-UpdateRec Kit " + prodgrph.Name + "-" + errorMessage);
 							}
@@ -270,17 +270,17 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							year = (int)Math.Round(Conversion.Val(Strings.Mid(cmonth, 7, 4)));
 							// CsgnGrph is keyed by part, store, year and month. It is updated
 							// whether or not consignment is on.
-							csgnrst.Seek("=", RuntimeHelpers.GetObjectValue(cpart), RuntimeHelpers.GetObjectValue(StoreCode), year, month, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+							csgnrst.Seek("=", cpart, StoreCode, year, month);
 							if (!csgnrst.NoMatch)
 							{
-								if (Operators.ConditionalCompareObjectEqual(EditRec(csgnrst), false, false))
+								if (!EditRec(csgnrst))
 								{
 									throw new Exception(" Error-UpdateRec Kit " + csgnrst.Name + "-" + errorMessage);
 								}
 							}
 							else
 							{
-								if (Operators.ConditionalCompareObjectEqual(AddNewRec(csgnrst), false, false))
+								if (!AddNewRec(csgnrst))
 								{
 									throw new Exception("Error-UpdateRec Kit " + csgnrst.Name + "-" + errorMessage);
 								}
@@ -291,7 +291,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							}
 
 							((_Field)csgnrst.Fields["UsageQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)csgnrst.Fields["UsageQty"]).Value), "")) + (usageQty * csupp * ckitqty);
-							if (Operators.ConditionalCompareObjectEqual(UpdateRec(csgnrst), false, false))
+							if (!UpdateRec(csgnrst))
 							{
 								throw new Exception("Error-UpdateRec " + csgnrst.Name + "-" + errorMessage);
 							}
@@ -299,7 +299,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							// component. Its Supp is negative because stock leaves the component.
 							if (Operators.ConditionalCompareObjectEqual(VELVATIXInfo.Fields["SupressKitTrn"].Value, false, false))
 							{
-								if (Operators.ConditionalCompareObjectEqual(AddNewRec(stkTrnRst), false, false))
+								if (!AddNewRec(stkTrnRst))
 								{
 									throw new Exception("Error-AddNew Kit " + stkTrnRst.Name + "-" + errorMessage);
 								}
@@ -317,7 +317,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
 								((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
 								// Record the transaction in stktrans
-								if (Operators.ConditionalCompareObjectEqual(UpdateRec(stkTrnRst), false, false))
+								if (!UpdateRec(stkTrnRst))
 								{
 									throw new Exception("Error-UpdateRec Kit " + stkTrnRst.Name + "-" + errorMessage);
 								}
@@ -329,7 +329,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 					}
 
 					// Update the main kit now
-					prodrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+					prodrst.Seek("=", ckitpart);
 					// The kit product itself is only updated when it exists in Product. Otherwise
 					// only the component changes are kept.
 					if (!prodrst.NoMatch)
@@ -344,7 +344,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 						if (Operators.ConditionalCompareObjectEqual(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["ZeroStock"]).Value), false, false))
 						{
 
-							if (Operators.ConditionalCompareObjectEqual(EditRec(prodrst), false, false))
+							if (!EditRec(prodrst))
 							{
 								throw new Exception("Error-EditRec Kit " + prodrst.Name + "-" + errorMessage);
 							}
@@ -353,8 +353,8 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							// trnStkQty is the stock before the build, and newStkQty adds the kits
 							// being built. The old stock is weighted against the new cost: for 10
 							// units at 11 plus 2 built at 12, the result is (110 + 24) / 12 ≈ 11.17.
-							float trnStkQty = (float)(Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), "")));
-							float newStkQty = (float)(trnStkQty + (csupp * ckitqty));
+							float trnStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["InStkQty"]).Value), ""));
+							float newStkQty = trnStkQty + (csupp * ckitqty);
 
 							curCost = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodrst.Fields["AveCost"]).Value), ""));
 
@@ -380,17 +380,17 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							{
 								// The kit's store consignment row receives the built quantity. A
 								// missing row is created with Part and Area only.
-								prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), StoreCode, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+								prodcsgnrst.Seek("=", ckitpart, StoreCode);
 								if (!prodcsgnrst.NoMatch)
 								{
-									if (Operators.ConditionalCompareObjectEqual(EditRec(prodcsgnrst), false, false))
+									if (!EditRec(prodcsgnrst))
 									{
 										throw new Exception("Error-Edit Kit " + prodcsgnrst.Name + "-" + errorMessage);
 									}
 								}
 								else
 								{
-									if (Operators.ConditionalCompareObjectEqual(AddNewRec(prodcsgnrst), false, false))
+									if (!AddNewRec(prodcsgnrst))
 									{
 										throw new Exception("Error-AddNew Kit " + prodcsgnrst.Name + "-" + errorMessage);
 									}
@@ -401,7 +401,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 								// the product, using the store's own AveCost and stock.
 								double csgnCost = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["AveCost"]).Value), ""));
 								float csgnStkQty = (float)Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), ""));
-								float newCsgnStkQty = (float)(csgnStkQty + (csupp * ckitqty));
+								float newCsgnStkQty = csgnStkQty + (csupp * ckitqty);
 								((_Field)prodcsgnrst.Fields["InStkQty"]).Value = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkQty"]).Value), "")) + (csupp * ckitqty);
 
 								((_Field)prodcsgnrst.Fields["LastCost"]).Value = lastCost;
@@ -420,13 +420,13 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 
 								// This save must happen before the warehouse Seek below, which
 								// moves off this row.
-								if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodcsgnrst), false, false))
+								if (!UpdateRec(prodcsgnrst))
 								{
 									throw new Exception("Error-UpdateRec Kit " + prodcsgnrst.Name + "-" + errorMessage);
 								}
 								// The warehouse row's stock becomes whqty for the kit's LocalQty
 								// and log entry, or 0 when that row is absent.
-								prodcsgnrst.Seek("=", RuntimeHelpers.GetObjectValue(ckitpart), csgnWH, RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value), RuntimeHelpers.GetObjectValue(Missing.Value));
+								prodcsgnrst.Seek("=", ckitpart, csgnWH);
 								if (!prodcsgnrst.NoMatch)
 								{
 									whqty = Conversion.Val(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)prodcsgnrst.Fields["InStkqty"]).Value), ""));
@@ -436,7 +436,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 									whqty = 0;
 								}
 
-								((_Field)prodrst.Fields["InStkQty"]).Value = RuntimeHelpers.GetObjectValue(addCsgn(ckitpart, pbsdb));
+								((_Field)prodrst.Fields["InStkQty"]).Value = addCsgn(ckitpart, pbsdb);
 
 
 							}
@@ -461,7 +461,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							((_Field)prodrst.Fields["LastModified"]).Value = RuntimeHelpers.GetObjectValue(((_Field)Info.Fields["VelvatixDate"]).Value);
 							// A failed save aborts the call. All component deductions are already
 							// written by this point.
-							if (Operators.ConditionalCompareObjectEqual(UpdateRec(prodrst), false, false))
+							if (!UpdateRec(prodrst))
 							{
 								throw new Exception("Error-UpdateRec Kit " + prodrst.Name + "-" + errorMessage);
 							}
@@ -472,7 +472,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 						{
 							// The kit's KM entry carries a positive Supp, which mirrors the
 							// negative component entries under the same ID and invoice.
-							if (Operators.ConditionalCompareObjectEqual(AddNewRec(stkTrnRst), false, false))
+							if (!AddNewRec(stkTrnRst))
 							{
 								throw new Exception("Error-AddNew Kit " + stkTrnRst.Name + "-" + errorMessage);
 							}
@@ -490,7 +490,7 @@ private string UpdateProductKits(string StoreCode, Database pbsdb, Recordset ps)
 							((_Field)stkTrnRst.Fields["BatchNo"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["BatchNo"]).Value), "")));
 							((_Field)stkTrnRst.Fields["Source"]).Value = Strings.Trim(Conversions.ToString(Operators.ConcatenateObject(RuntimeHelpers.GetObjectValue(((_Field)ps.Fields["Source"]).Value), "")));
 
-							if (Operators.ConditionalCompareObjectEqual(UpdateRec(stkTrnRst), false, false))
+							if (!UpdateRec(stkTrnRst))
 							{
 								throw new Exception("Error-UpdateRec Kit " + stkTrnRst.Name + "-" + errorMessage);
 							}
