@@ -19,8 +19,8 @@ Public Class Login
             If System.IO.File.Exists(txtMDBLocation.Text + "\Velvatix.mdb") = True Then
                 ' Create truncates the file, leaving only the folder on its first line, which is
                 ' what Login_Load reads back.
-                Dim file3 As New FileStream(Application.StartupPath + "\Info.dat", FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite)
-                Dim sw As New StreamWriter(file3)
+                Dim fs As New FileStream(Application.StartupPath + "\Info.dat", FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite)
+                Dim sw As New StreamWriter(fs)
                 sw.WriteLine(txtMDBLocation.Text)
                 sw.Close()
                 Share.DbLocation = txtMDBLocation.Text
@@ -84,8 +84,8 @@ Public Class Login
         ' Choosing a folder cancels auto-connect for the rest of this session.
         Timer1.Enabled = False
         lblTimer.Visible = False
-        Dim rbt As DialogResult = FolderBrowserDialog1.ShowDialog
-        If rbt = System.Windows.Forms.DialogResult.OK Then
+        Dim result As DialogResult = FolderBrowserDialog1.ShowDialog
+        If result = System.Windows.Forms.DialogResult.OK Then
             txtMDBLocation.Text = FolderBrowserDialog1.SelectedPath
         End If
 

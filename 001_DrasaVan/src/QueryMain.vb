@@ -124,18 +124,18 @@ Public Class QueryMain
             ' no rows, the file created above is left empty.
             If ds.Tables(0).Rows.Count > 0 Then
                 Dim I As Integer = 0, II As Integer = 0
-                Dim STR As String = "", ED As String = ""
+                Dim CsvLine As String = "", Cell As String = ""
 
                 'Loop through first row to get headers
                 For I = 0 To ds.Tables(0).Columns.Count - 1
                     ' The trailing comma is cut after the loop: "ID,NAME," becomes "ID,NAME".
-                    STR &= ds.Tables(0).Columns(I).ColumnName & ","
+                    CsvLine &= ds.Tables(0).Columns(I).ColumnName & ","
                 Next I
                 'Delete last comma
-                STR = Mid(STR, 1, STR.Length() - 1)
+                CsvLine = Mid(CsvLine, 1, CsvLine.Length() - 1)
 
                 'Write to file
-                StrSW.WriteLine(STR)
+                StrSW.WriteLine(CsvLine)
 
                 'Write data to file
                 For I = 0 To ds.Tables(0).Rows.Count - 1
@@ -148,26 +148,26 @@ Public Class QueryMain
                     End If
 
                     'Loop through columns
-                    STR = ""
-                    Dim VR As DataRow
+                    CsvLine = ""
+                    Dim Row As DataRow
                     For II = 0 To ds.Tables(0).Columns.Count - 1
-                        VR = ds.Tables(0).Rows.Item(I)
-                        ED = Trim(VR(II) & "")
+                        Row = ds.Tables(0).Rows.Item(I)
+                        Cell = Trim(Row(II) & "")
 
                         'Check for commas
-                        ED = ED.Replace(",", "")
+                        Cell = Cell.Replace(",", "")
                         ' Commas are stripped and line breaks become spaces, so every row stays on
                         ' one line with the same column count: "Smith, J" becomes "Smith J".
-                        ED = ED.Replace(vbLf, " ")
-                        ED = ED.Replace(vbCr, " ")
+                        Cell = Cell.Replace(vbLf, " ")
+                        Cell = Cell.Replace(vbCr, " ")
                         'Add to comma separated list
-                        STR &= ED & ","
+                        CsvLine &= Cell & ","
                     Next II
                     'Delete last comma
-                    STR = Mid(STR, 1, STR.Length() - 1)
+                    CsvLine = Mid(CsvLine, 1, CsvLine.Length() - 1)
 
                     'Write to file
-                    StrSW.WriteLine(STR)
+                    StrSW.WriteLine(CsvLine)
                 Next I
                 lblStatus.Text = "Completed..."
             End If
